@@ -135,18 +135,14 @@ namespace NWDirLib
     /// event sink.
     /// </summary>
     [ComVisible(false)]
-    [TypeLibType(((short)(16)))]
     public delegate void _DNWDirEvents_RefreshViewsEventHandler();
     
-    [TypeLibType(((short)(16)))]
     [ComVisible(false)]
     public delegate void _DNWDirEvents_EntryAddedEventHandler([MarshalAs(UnmanagedType.Interface)] NWEntry NewEntry);
     
-    [TypeLibType(((short)(16)))]
     [ComVisible(false)]
     public delegate void _DNWDirEvents_EntryDeletedEventHandler([MarshalAs(UnmanagedType.Interface)] NWEntry OldEntry);
     
-    [TypeLibType(((short)(16)))]
     [ComVisible(false)]
     public delegate void _DNWDirEvents_SearchCompletedEventHandler([MarshalAs(UnmanagedType.Struct)] object Results);
     
@@ -444,4 +440,98 @@ namespace NWDirLib
         [DispId(20)]
         public virtual extern bool AddFieldValue([MarshalAs(UnmanagedType.BStr)] string FieldName, [MarshalAs(UnmanagedType.Struct)] object Value);
     }
+    
+    /// <summary>
+    /// Coclass interface of the directory control: _DNWDir with the name of the logged-in account.
+    /// </summary>
+    [ComImport()]
+    [Guid("4F021AE1-9E98-11D0-A808-00C04FDCD94A")]
+    [InterfaceType(((short)(2)))]
+    [CoClass(typeof(NWDirClass))]
+    public interface NWDir : _DNWDir
+    {
+        string LoginName { get; }
+    }
+    
+    /// <summary>
+    /// The class behind NWDir. It does not create the control by its Guid (Mono has no COM): it asks
+    /// the Visual Basic run time for the control by its ProgId and hands each member on to it.
+    /// </summary>
+    public class NWDirClass : NWDir
+    {
+        private readonly NWDir control = (NWDir)Microsoft.VisualBasic.Interaction.CreateObject("NWDirLib.NWDir");
+        
+        public virtual string LoginName => control.LoginName;
+        public virtual string ContextFromFullName(string FullName) => control.ContextFromFullName(FullName);
+        public virtual string FullNameFromTreeAndContext(string TreeName, string ContextName) => control.FullNameFromTreeAndContext(TreeName, ContextName);
+        public virtual string TreeFromFullName(string FullName) => control.TreeFromFullName(FullName);
+        public virtual void Search(string NameFilter, string ClassFilter, NWSearchScope Scope, string StartContext, NWSearchMode SearchMode) => control.Search(NameFilter, ClassFilter, Scope, StartContext, SearchMode);
+        public virtual void StopSearch() => control.StopSearch();
+        public virtual NWEntry FindNextEntry() => control.FindNextEntry();
+        public virtual void SearchLimited(string NameFilter, string ClassFilter, NWSearchScope Scope, string StartContext, NWSearchMode SearchMode, int Limit) => control.SearchLimited(NameFilter, ClassFilter, Scope, StartContext, SearchMode, Limit);
+        public virtual NWEntry FindEntry(string Name, object Key, object Value) => control.FindEntry(Name, Key, Value);
+        public virtual NWEntry FindPrevEntry() => control.FindPrevEntry();
+        public virtual void AboutBox() => control.AboutBox();
+    }
+    
+    /// <summary>
+    /// The entry members the program calls, with the DispIds NWEntryClass gives them.
+    /// </summary>
+    [ComImport()]
+    [Guid("4BB3D261-19F0-486B-9C8C-636E851738C3")]
+    [InterfaceType(((short)(2)))]
+    public interface INWEntry
+    {
+        [DispId(12)]
+        bool SetFieldValue([MarshalAs(UnmanagedType.BStr)] string FieldName, [MarshalAs(UnmanagedType.Struct)] object Value);
+        
+        [DispId(14)]
+        bool Update();
+        
+        [DispId(15)]
+        void Abort();
+        
+        [DispId(17)]
+        [return: MarshalAs(UnmanagedType.Struct)]
+        object GetFieldValue([MarshalAs(UnmanagedType.BStr)] string FieldName, [Optional()] [MarshalAs(UnmanagedType.Struct)] object DefaultValue, [Optional()] [MarshalAs(UnmanagedType.Struct)] object ForceAsArray);
+    }
+    
+    [ComImport()]
+    [Guid("4BB3D261-19F0-486B-9C8C-636E851738C3")]
+    [CoClass(typeof(NWEntryClass))]
+    public interface NWEntry : INWEntry
+    {
+    }
+    
+    /// <summary>
+    /// An octet string value: Data holds its bytes.
+    /// </summary>
+    [ComImport()]
+    [Guid("7DBED763-D02D-405D-BF25-D3A09154327A")]
+    [InterfaceType(((short)(2)))]
+    [CoClass(typeof(NWOctetStringClass))]
+    public interface NWOctetString
+    {
+        object Data { get; set; }
+    }
+    
+    public class NWOctetStringClass : NWOctetString
+    {
+        public virtual object Data { get; set; }
+    }
+    
+    // Interfaces the collection classes above implement; nothing calls their members.
+    [ComImport()] [Guid("2D9D4A09-7DA9-497D-A1C6-258B8EDF574F")] [InterfaceType(((short)(2)))] public interface INWLayoutDescriptions { }
+    [ComImport()] [Guid("2D9D4A09-7DA9-497D-A1C6-258B8EDF574F")] public interface NWLayoutDescriptions : INWLayoutDescriptions { }
+    [ComImport()] [Guid("17A6D96F-8B41-44BB-AB81-6E939E6A432C")] [InterfaceType(((short)(2)))] public interface NWLayoutDescription { }
+    [ComImport()] [Guid("86643F33-1FF6-46FF-BB74-79CD8144BB98")] [InterfaceType(((short)(2)))] public interface INWPictures { }
+    [ComImport()] [Guid("86643F33-1FF6-46FF-BB74-79CD8144BB98")] public interface NWPictures : INWPictures { }
+    [ComImport()] [Guid("A5C1C6E0-5399-4278-A5D4-34F11CE1F423")] [InterfaceType(((short)(2)))] public interface INWFieldTypes { }
+    [ComImport()] [Guid("A5C1C6E0-5399-4278-A5D4-34F11CE1F423")] public interface NWFieldTypes : INWFieldTypes { }
+    [ComImport()] [Guid("4C05B9E2-F87D-4AD5-841F-BFCFB3A1F461")] [InterfaceType(((short)(2)))] public interface NWFieldType { }
+    [ComImport()] [Guid("FE53240E-DC52-4013-936A-3363A8A6E10E")] [InterfaceType(((short)(2)))] public interface INWEntries { }
+    [ComImport()] [Guid("FE53240E-DC52-4013-936A-3363A8A6E10E")] public interface NWEntries : INWEntries { }
+    [ComImport()] [Guid("B405E2F7-56EF-4D0E-9EF6-C5C38E3D443E")] [InterfaceType(((short)(2)))] public interface INWFieldDescriptions { }
+    [ComImport()] [Guid("B405E2F7-56EF-4D0E-9EF6-C5C38E3D443E")] public interface NWFieldDescriptions : INWFieldDescriptions { }
+    [ComImport()] [Guid("E677C193-29E5-4C59-A5CA-BB7FA11C6DA6")] [InterfaceType(((short)(2)))] public interface NWFieldDescription { }
 }
