@@ -17,10 +17,13 @@ Public Class DirectoryControl
     End Property
 
     Public Function FindEntry(Name As String, Optional Key As Object = Nothing, Optional Value As Object = Nothing) As NWDirLib.NWEntry Implements NWDirLib._DNWDir.FindEntry
-        For Each Entry In Tree.Root.Elements("entry")
-            If String.Equals(Entry.@name, Name, StringComparison.OrdinalIgnoreCase) Then Return New DirectoryEntry(Entry, Sub() Tree.Save(TreeFile))
-        Next
-        Return Nothing
+        Dim Entry = Named(Tree.Root.Elements("entry"), Name)
+        Return If(Entry Is Nothing, Nothing, New DirectoryEntry(Entry, Sub() Tree.Save(TreeFile)))
+    End Function
+
+    ' Entries and fields by name: the directory's names compare without regard to case.
+    Friend Shared Function Named(Elements As IEnumerable(Of XElement), Name As String) As XElement
+        Return Elements.FirstOrDefault(Function(E) String.Equals(E.@name, Name, StringComparison.OrdinalIgnoreCase))
     End Function
 
     Public Function ContextFromFullName(FullName As String) As String Implements NWDirLib._DNWDir.ContextFromFullName
@@ -75,7 +78,7 @@ Public Class DirectoryEntry
     End Sub
 
     Private Function Field(FieldName As String) As XElement
-        Return Entry.Elements("field").FirstOrDefault(Function(F) String.Equals(F.@name, FieldName, StringComparison.OrdinalIgnoreCase))
+        Return DirectoryControl.Named(Entry.Elements("field"), FieldName)
     End Function
 
     Public Function GetFieldValue(FieldName As String, Optional DefaultValue As Object = Nothing, Optional ForceAsArray As Object = Nothing) As Object Implements NWDirLib.INWEntry.GetFieldValue
