@@ -51,8 +51,9 @@ Public Class DirectoryTests
     <Fact>
     Public Sub AssetTagOnlyWritesTheAssetTagAloneOrLeavesItUnchanged()
         Run("AssetTagOnly=1")
-        Assert.Contains("   Asset Tag Only (no license required)", Log())
-        Assert.Equal({"Updating Asset Tag:", "   ACME-00001 -> ACME-00417", "     -> Success"}, Log().SkipWhile(Function(Line) Line <> "Updating Asset Tag:").Take(3))
+        Dim Lines = Log()
+        Assert.Contains("   Asset Tag Only (no license required)", Lines)
+        Assert.Equal({"Updating Asset Tag:", "   ACME-00001 -> ACME-00417", "     -> Success"}, Lines.SkipWhile(Function(Line) Line <> "Updating Asset Tag:").Take(3))
         Assert.Equal("ACME-00417", Field("Asset Tag").@value)
         Assert.Equal("2048 MB", Field("Memory Size").@value)
         Start()
@@ -62,9 +63,10 @@ Public Class DirectoryTests
     <Fact>
     Public Sub AnUnknownWorkstationObjectChangesNothing()
         Run(IdentificationKey & "\Workstation Object=CN=WKS99.OU=Workstations.O=Acme")
-        Assert.Contains("   NDS:\\TREE\Acme\Workstations\WKS99", Log())
-        Assert.Contains(Log(), Function(Line) Line.EndsWith("(ra)"))
-        Assert.DoesNotContain("     -> Success", Log())
+        Dim Lines = Log()
+        Assert.Contains("   NDS:\\TREE\Acme\Workstations\WKS99", Lines)
+        Assert.Contains(Lines, Function(Line) Line.EndsWith("(ra)"))
+        Assert.DoesNotContain("     -> Success", Lines)
         Assert.Equal(File.ReadAllText(Path.Combine(Sample, "directory.xml")), File.ReadAllText("directory.xml"))
     End Sub
 End Class

@@ -7,15 +7,17 @@ Public Class RunTests
         Assert.Contains("Updating changed eDirectory Values:", Form.TextBox1.Text)
         CType(Form.AcceptButton, Button).PerformClick()
         Assert.True(Form.IsDisposed)
-        Assert.Equal("________________________________________________________________", Log()(Log().Length - 2))
+        Dim Lines = Log()
+        Assert.Equal("________________________________________________________________", Lines(Lines.Length - 2))
     End Sub
 
     <Fact>
     Public Sub HiddenRunGoesToTheLogAndEndsByItself()
         Dim Form = Run("DebugLevel=0")
         Assert.True(Form.IsDisposed)
-        Assert.Contains("Updating changed eDirectory Values:", Log())
-        Assert.Equal("________________________________________________________________", Log()(Log().Length - 2))
+        Dim Lines = Log()
+        Assert.Contains("Updating changed eDirectory Values:", Lines)
+        Assert.Equal("________________________________________________________________", Lines(Lines.Length - 2))
     End Sub
 
     <Fact>
@@ -44,16 +46,18 @@ Public Class RunTests
     <Fact>
     Public Sub AnEmptyWorkstationObjectStopsTheRun()
         Run(IdentificationKey & "\Workstation Object=")
-        Assert.Equal({"Workstation Object:", "   (not found)", ""}, Log().Skip(6).Take(3))
-        Assert.DoesNotContain("License: ", Log())
-        Assert.DoesNotContain("Current eDirectory Values:", Log())
+        Dim Lines = Log()
+        Assert.Equal({"Workstation Object:", "   (not found)", ""}, Lines.Skip(6).Take(3))
+        Assert.DoesNotContain("License: ", Lines)
+        Assert.DoesNotContain("Current eDirectory Values:", Lines)
     End Sub
 
     <Fact>
     Public Sub WithoutALicenceFileTheRunIsATrial()
         Run()
-        Assert.Contains("   <License not found> ", Log())
-        Assert.Contains("   Trial (compatible, no license required)", Log())
+        Dim Lines = Log()
+        Assert.Contains("   <License not found> ", Lines)
+        Assert.Contains("   Trial (compatible, no license required)", Lines)
     End Sub
 
     <Fact>
@@ -61,9 +65,10 @@ Public Class RunTests
         Reset()
         File.WriteAllText("license.lic", "QUANTITY=1" & vbCrLf & "TREES=TREE" & vbCrLf)
         Start()
-        Dim Message = Log()(Array.IndexOf(Log(), "License: ") + 1)
+        Dim Lines = Log()
+        Dim Message = Lines(Array.IndexOf(Lines, "License: ") + 1)
         Assert.NotEmpty(Message.Trim)
         Assert.DoesNotContain("Could not find file", Message)
-        Assert.Contains("   Trial (compatible, no license required)", Log())
+        Assert.Contains("   Trial (compatible, no license required)", Lines)
     End Sub
 End Class
