@@ -631,8 +631,10 @@ Public Class Form1
 
         MyRegKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion")
         VersionNumber = MyRegKey.GetValue("VersionNumber")
+        MyRegKey.Close()
         MyRegKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion")
         CurrentBuildNumber = MyRegKey.GetValue("CurrentBuildNumber")
+        MyRegKey.Close()
         MyRegKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Control\ProductOptions")
         ProductType = MyRegKey.GetValue("ProductType")
         MyRegKey.Close()
@@ -691,7 +693,7 @@ Public Class Form1
         Dim CsdName
 
         MyRegKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion")
-        CsdName = MyRegKey.GetValue("CSDVersion")
+        CsdName = MyRegKey.GetValue("CSDVersion", "")
         CurrentVersion = MyRegKey.GetValue("Currentversion")
         MyRegKey.Close()
 
@@ -707,11 +709,12 @@ Public Class Form1
         Dim ServicePack
 
         MyRegKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Novell\NetWareWorkstation\CurrentVersion")
-        MajorVersion = MyRegKey.GetValue("MajorVersion").ToString
-        MinorVersion = MyRegKey.GetValue("MinorVersion").ToString
-        MajorInternalVersion = MyRegKey.GetValue("MajorInternalVersion").ToString
-        MinorInternalVersion = MyRegKey.GetValue("MinorInternalVersion").ToString
-        ServicePack = MyRegKey.GetValue("Service Pack").ToString
+        If MyRegKey Is Nothing Then Return ""
+        MajorVersion = MyRegKey.GetValue("MajorVersion", "").ToString
+        MinorVersion = MyRegKey.GetValue("MinorVersion", "").ToString
+        MajorInternalVersion = MyRegKey.GetValue("MajorInternalVersion", "").ToString
+        MinorInternalVersion = MyRegKey.GetValue("MinorInternalVersion", "").ToString
+        ServicePack = MyRegKey.GetValue("Service Pack", "").ToString
         MyRegKey.Close()
 
         If MajorVersion = "" Then
@@ -733,6 +736,7 @@ Public Class Form1
 
         MyRegKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Novell\ZENworks")
         Version = MyRegKey.GetValue("Version")
+        MyRegKey.Close()
 
         MyRegKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Novell\ZENworks\ZfD\Agent")
         Dim SPNum = MyRegKey.GetValue("Support Pack")

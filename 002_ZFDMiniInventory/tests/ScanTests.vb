@@ -44,4 +44,17 @@ Public Class ScanTests
         Run("SOFTWARE\Microsoft\Windows NT\CurrentVersion\CurrentBuildNumber=9200")
         Assert.Contains("   ZEN:INV OS Type: Microsoft Unknown Operating System (9200WinNT)", Scanned())
     End Sub
+
+    <Fact>
+    Public Sub AWorkstationWithoutServicePacksOrClientKeyIsStillScanned()
+        Reset()
+        Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion", True).DeleteValue("CSDVersion")
+        Registry.LocalMachine.OpenSubKey("SOFTWARE\Novell\NetWareWorkstation\CurrentVersion", True).DeleteValue("Service Pack")
+        Start()
+        Assert.Equal({"   ZEN:INV Novell Client Version: 4.91.5.0", "   ZEN:INV OS Revision: 5.1 "}, Scanned().Skip(7).Take(2))
+        Reset()
+        Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\Novell\NetWareWorkstation")
+        Start()
+        Assert.Contains("   ZEN:INV Novell Client Version: ", Scanned())
+    End Sub
 End Class
