@@ -8,6 +8,12 @@ Public Class DirectoryTests
         Return BitConverter.ToString(Text.Select(Function(C) CByte(AscW(C))).ToArray).Replace("-", "")
     End Function
 
+    ' What a run wrote to a field, from its log: a trial puts its texts into two fields at random.
+    Private Shared Function NewValue(Lines As String(), Name As String) As String
+        Dim Change = Lines.SkipWhile(Function(Line) Line <> "Updating changed eDirectory Values:").First(Function(Line) Line.StartsWith("   ZEN:INV " & Name & ": "))
+        Return Change.Substring(Change.IndexOf(" -> ") + 4)
+    End Function
+
     <Fact>
     Public Sub ATrialRunWritesEachChangedFieldAndTheNextRunReadsThemBack()
         Run()
@@ -19,15 +25,16 @@ Public Class DirectoryTests
         Assert.Contains(Lines, Function(Line) Line.EndsWith(" -> +++ Inventory Data collected and updated by ZFD Mini Inventory +++"))
         Assert.Contains(Lines, Function(Line) Line.EndsWith(" -> +++ Unlicensed Trial Mode, see www.elberio.com/inventory +++"))
         Assert.DoesNotContain(Lines, Function(Line) Line.Contains("-> Failure") OrElse Line.Contains("Error"))
-        Assert.Equal(Octets("[C: 76317 MB] [D: 152625 MB] "), Field("Disk Info").@value)
+        Dim Disks = NewValue(Lines, "Disk Info")
+        Assert.Equal(Octets(Disks), Field("Disk Info").@value)
         Dim Written = #1/1/1970#.AddMilliseconds(CDbl(Field("Last Scan Date").@value)).Add(TimeZone.CurrentTimeZone.GetUtcOffset(Now))
         Assert.InRange(Now - Written, TimeSpan.Zero, TimeSpan.FromMinutes(1))
 
         Start()
         Current = Log().SkipWhile(Function(Line) Line <> "Current eDirectory Values:").ToArray
-        Assert.Contains("   ZEN:INV Disk Info: [C: 76317 MB] [D: 152625 MB] ", Current)
+        Assert.Contains("   ZEN:INV Disk Info: " & Disks, Current)
         Assert.Contains("   ZEN:INV Last Scan Date: " & CStr(Written), Current)
-        Assert.Contains("   ZEN:INV Asset Tag: ACME-00417", Current)
+        Assert.Contains("   ZEN:INV Asset Tag: " & NewValue(Lines, "Asset Tag"), Current)
     End Sub
 
     <Fact>
@@ -45,7 +52,7 @@ Public Class DirectoryTests
         Next
         Assert.Null(Field("Serial Number"))
         Assert.Equal("5B5374616E646172642045746865726E657420416461707465725D20", Field("NIC Type").@value)
-        Assert.Equal("ACME-00417", Field("Asset Tag").@value)
+        Assert.Equal(NewValue(Lines, "Asset Tag"), Field("Asset Tag").@value)
     End Sub
 
     <Fact>
