@@ -10,4 +10,4 @@ folder="$(realpath -m "${1:-${TMPDIR:-/tmp}/zfd-workstation}")"
 dotnet build "$root/ZFDMiniInventory.slnx" --nologo -v q > /tmp/zfd-build.log || { cat /tmp/zfd-build.log; exit 1; }
 [ -d "$folder" ] || cp -r "$root/stubs/workstation" "$folder"
 cd "$folder"
-MONO_REGISTRY_PATH="$folder/registry" exec mono "$root/002_ZFDMiniInventory/src/bin/Debug/net48/ZFDMiniInventory.exe"
+MONO_REGISTRY_PATH="$folder/registry" exec mono "$root/ZFDMiniInventory/src/bin/Debug/net48/ZFDMiniInventory.exe"
