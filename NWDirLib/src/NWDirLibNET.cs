@@ -7,13 +7,13 @@ namespace NWDirLib
     
     
     /// <summary>
-    /// Dispatch-only interface (InterfaceType 2): every call goes through IDispatch by DispId, so
+    /// Dispatch-only interface (InterfaceIsIDispatch): every call goes through IDispatch by DispId, so
     /// the DispId values, not the order of members, must match the component.
     /// </summary>
     [ComImport()]
-    [TypeLibType(((short)(4112)))]
+    [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDispatchable)]
     [Guid("4F021AE1-9E98-11D0-A808-00C04FDCD94A")]
-    [InterfaceType(((short)(2)))]
+    [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
     public interface _DNWDir
     {
         
@@ -105,9 +105,9 @@ namespace NWDirLib
     /// four delegates below that carry the same signatures.
     /// </summary>
     [ComImport()]
-    [TypeLibType(((short)(4096)))]
+    [TypeLibType(TypeLibTypeFlags.FDispatchable)]
     [Guid("4F021AE2-9E98-11D0-A808-00C04FDCD94A")]
-    [InterfaceType(((short)(2)))]
+    [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
     public interface _DNWDirEvents
     {
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
@@ -188,8 +188,8 @@ namespace NWDirLib
     /// extern call into it, so the members hold no managed logic.
     /// </summary>
     [ComImport()]
-    [TypeLibType(((short)(2)))]
-    [ClassInterface(((short)(0)))]
+    [TypeLibType(TypeLibTypeFlags.FCanCreate)]
+    [ClassInterface(ClassInterfaceType.None)]
     [Guid("A241A312-BCC7-11D0-B634-00C04FC9717B")]
     public class NWLayoutDescriptionsClass : INWLayoutDescriptions, NWLayoutDescriptions, IEnumerable
     {
@@ -222,8 +222,8 @@ namespace NWDirLib
     }
     
     [ComImport()]
-    [TypeLibType(((short)(2)))]
-    [ClassInterface(((short)(0)))]
+    [TypeLibType(TypeLibTypeFlags.FCanCreate)]
+    [ClassInterface(ClassInterfaceType.None)]
     [Guid("F6A00F61-C6A6-11D0-A80A-00C04FDCD94A")]
     public class NWPicturesClass : INWPictures, NWPictures, IEnumerable
     {
@@ -235,8 +235,8 @@ namespace NWDirLib
     }
     
     [ComImport()]
-    [TypeLibType(((short)(2)))]
-    [ClassInterface(((short)(0)))]
+    [TypeLibType(TypeLibTypeFlags.FCanCreate)]
+    [ClassInterface(ClassInterfaceType.None)]
     [Guid("970294B4-D1F3-11D0-B653-00C04FC9717B")]
     public class NWFieldTypesClass : INWFieldTypes, NWFieldTypes, System.Collections.IEnumerable
     {
@@ -320,7 +320,7 @@ namespace NWDirLib
     [ComImport()]
     [Guid("11D53067-A533-11D0-B613-00C04FC9717B")]
     [ClassInterface(ClassInterfaceType.None)]
-    [TypeLibType(((short)(2)))]
+    [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     public class NWEntriesClass : INWEntries, NWEntries, System.Collections.IEnumerable
     {
         
@@ -350,7 +350,7 @@ namespace NWDirLib
     [ComImport()]
     [Guid("4E7374E7-BC22-11D0-B633-00C04FC9717B")]
     [ClassInterface(ClassInterfaceType.None)]
-    [TypeLibType(((short)(2)))]
+    [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     public class NWFieldDescriptionsClass : INWFieldDescriptions, NWFieldDescriptions, System.Collections.IEnumerable
     {
         
@@ -371,7 +371,7 @@ namespace NWDirLib
     [ComImport()]
     [Guid("B887E265-9EEE-11D0-B605-00C04FC9717B")]
     [ClassInterface(ClassInterfaceType.None)]
-    [TypeLibType(((short)(2)))]
+    [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     public class NWEntryClass : INWEntry, NWEntry
     {
         
@@ -446,7 +446,7 @@ namespace NWDirLib
     /// </summary>
     [ComImport()]
     [Guid("4F021AE1-9E98-11D0-A808-00C04FDCD94A")]
-    [InterfaceType(((short)(2)))]
+    [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
     [CoClass(typeof(NWDirClass))]
     public interface NWDir : _DNWDir
     {
@@ -479,7 +479,7 @@ namespace NWDirLib
     /// </summary>
     [ComImport()]
     [Guid("4BB3D261-19F0-486B-9C8C-636E851738C3")]
-    [InterfaceType(((short)(2)))]
+    [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
     public interface INWEntry
     {
         [DispId(12)]
@@ -508,7 +508,7 @@ namespace NWDirLib
     /// </summary>
     [ComImport()]
     [Guid("7DBED763-D02D-405D-BF25-D3A09154327A")]
-    [InterfaceType(((short)(2)))]
+    [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
     [CoClass(typeof(NWOctetStringClass))]
     public interface NWOctetString
     {
@@ -521,17 +521,17 @@ namespace NWDirLib
     }
     
     // Interfaces the collection classes above implement; nothing calls their members.
-    [ComImport()] [Guid("2D9D4A09-7DA9-497D-A1C6-258B8EDF574F")] [InterfaceType(((short)(2)))] public interface INWLayoutDescriptions { }
+    [ComImport()] [Guid("2D9D4A09-7DA9-497D-A1C6-258B8EDF574F")] [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)] public interface INWLayoutDescriptions { }
     [ComImport()] [Guid("2D9D4A09-7DA9-497D-A1C6-258B8EDF574F")] public interface NWLayoutDescriptions : INWLayoutDescriptions { }
-    [ComImport()] [Guid("17A6D96F-8B41-44BB-AB81-6E939E6A432C")] [InterfaceType(((short)(2)))] public interface NWLayoutDescription { }
-    [ComImport()] [Guid("86643F33-1FF6-46FF-BB74-79CD8144BB98")] [InterfaceType(((short)(2)))] public interface INWPictures { }
+    [ComImport()] [Guid("17A6D96F-8B41-44BB-AB81-6E939E6A432C")] [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)] public interface NWLayoutDescription { }
+    [ComImport()] [Guid("86643F33-1FF6-46FF-BB74-79CD8144BB98")] [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)] public interface INWPictures { }
     [ComImport()] [Guid("86643F33-1FF6-46FF-BB74-79CD8144BB98")] public interface NWPictures : INWPictures { }
-    [ComImport()] [Guid("A5C1C6E0-5399-4278-A5D4-34F11CE1F423")] [InterfaceType(((short)(2)))] public interface INWFieldTypes { }
+    [ComImport()] [Guid("A5C1C6E0-5399-4278-A5D4-34F11CE1F423")] [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)] public interface INWFieldTypes { }
     [ComImport()] [Guid("A5C1C6E0-5399-4278-A5D4-34F11CE1F423")] public interface NWFieldTypes : INWFieldTypes { }
-    [ComImport()] [Guid("4C05B9E2-F87D-4AD5-841F-BFCFB3A1F461")] [InterfaceType(((short)(2)))] public interface NWFieldType { }
-    [ComImport()] [Guid("FE53240E-DC52-4013-936A-3363A8A6E10E")] [InterfaceType(((short)(2)))] public interface INWEntries { }
+    [ComImport()] [Guid("4C05B9E2-F87D-4AD5-841F-BFCFB3A1F461")] [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)] public interface NWFieldType { }
+    [ComImport()] [Guid("FE53240E-DC52-4013-936A-3363A8A6E10E")] [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)] public interface INWEntries { }
     [ComImport()] [Guid("FE53240E-DC52-4013-936A-3363A8A6E10E")] public interface NWEntries : INWEntries { }
-    [ComImport()] [Guid("B405E2F7-56EF-4D0E-9EF6-C5C38E3D443E")] [InterfaceType(((short)(2)))] public interface INWFieldDescriptions { }
+    [ComImport()] [Guid("B405E2F7-56EF-4D0E-9EF6-C5C38E3D443E")] [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)] public interface INWFieldDescriptions { }
     [ComImport()] [Guid("B405E2F7-56EF-4D0E-9EF6-C5C38E3D443E")] public interface NWFieldDescriptions : INWFieldDescriptions { }
-    [ComImport()] [Guid("E677C193-29E5-4C59-A5CA-BB7FA11C6DA6")] [InterfaceType(((short)(2)))] public interface NWFieldDescription { }
+    [ComImport()] [Guid("E677C193-29E5-4C59-A5CA-BB7FA11C6DA6")] [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)] public interface NWFieldDescription { }
 }
