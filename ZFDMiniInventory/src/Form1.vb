@@ -208,12 +208,12 @@ Public Class Form1
                 If AssetTagOnly Then
                     DebugOut("   Asset Tag Only (no license required)")
                 Else
-                    Dim Enhanced1
-                    If Enhanced Then Enhanced1 = "enhanced" Else Enhanced1 = "compatible"
+                    Dim ScanMode
+                    If Enhanced Then ScanMode = "enhanced" Else ScanMode = "compatible"
                     If Licensed Then
-                        DebugOut("   Licensed (" & Enhanced1 & ")")
+                        DebugOut("   Licensed (" & ScanMode & ")")
                     Else
-                        DebugOut("   Trial (" & Enhanced1 & ", no license required)")
+                        DebugOut("   Trial (" & ScanMode & ", no license required)")
                     End If
                 End If
                 DebugOut("")
@@ -365,7 +365,7 @@ Public Class Form1
 
     ' The UpdateNDSInfo called by Form1.Load
     Public Sub UpdateNDSInfo(ByVal EntryNDSPath As String)
-        Dim a
+        Dim FieldValues
 
         Try
             DebugOut("")
@@ -378,10 +378,10 @@ Public Class Form1
 
                 Try
 
-                    a = NWEntry.GetFieldValue(Attr(i, cAttrName), "", True)
+                    FieldValues = NWEntry.GetFieldValue(Attr(i, cAttrName), "", True)
                     Select Case Attr(i, cAttrType)
                         Case cDateTime
-                            Attr(i, cAttrNDSValue) = CDate("1/1/1970").AddMilliseconds(CDbl(a(0))).Add(TZOffset)
+                            Attr(i, cAttrNDSValue) = CDate("1/1/1970").AddMilliseconds(CDbl(FieldValues(0))).Add(TZOffset)
                         Case cOctetString
                             Bytes = NWEntry.GetFieldValue(Attr(i, cAttrName)).Data
                             Attr(i, cAttrNDSValue) = ""
@@ -389,7 +389,7 @@ Public Class Form1
                                 Attr(i, cAttrNDSValue) = Attr(i, cAttrNDSValue) + ChrW(Bytes(j))
                             Next
                         Case Else
-                            Attr(i, cAttrNDSValue) = a(0).ToString()
+                            Attr(i, cAttrNDSValue) = FieldValues(0).ToString()
                     End Select
                 Catch ex As System.Exception
                     DebugOut("   " & Attr(i, cAttrName) & ": Error: " & ex.Message & " (ra)")
@@ -528,7 +528,7 @@ Public Class Form1
         NDSPath = "NDS:\" & NDSPath
     End Function
 
-    ' The getinventorydata function called by Form1.Load
+    ' The GatherInvData called by Form1.Load
     Public Sub GatherInvData()
 
         Dim WMI
@@ -579,15 +579,15 @@ Public Class Form1
                   WMI.Manufacturer.ToString <> "Microsoft" And _
                   WMI.Manufacturer.ToString <> "Novell" Then
 
-                    Attr(cMacAddress, cAttrScanValue) = Attr(cMacAddress, cAttrScanValue) & "[" & WMI.MACAddress.ToString & "] "
+                    Attr(cMACAddress, cAttrScanValue) = Attr(cMACAddress, cAttrScanValue) & "[" & WMI.MACAddress.ToString & "] "
                     If Not Enhanced Then
-                        Attr(cMacAddress, cAttrScanValue) = Replace(Attr(cMacAddress, cAttrScanValue), ":", "")
+                        Attr(cMACAddress, cAttrScanValue) = Replace(Attr(cMACAddress, cAttrScanValue), ":", "")
                     End If
 
                     Attr(cNicType, cAttrScanValue) = Attr(cNicType, cAttrScanValue) & "[" & WMI.Description.ToString & "] "
 
                     For Each WMI2 In GetObject("winmgmts:").InstancesOf("Win32_NetworkAdapterConfiguration")
-                        If WMI.index = WMI2.Index Then
+                        If WMI.Index = WMI2.Index Then
                             If WMI2.IPAddress.ToString <> "" Then
 
                                 Attr(cIPAddress, cAttrScanValue) = Attr(cIPAddress, cAttrScanValue) & "[" & _
@@ -624,7 +624,7 @@ Public Class Form1
 
     ' Function to determine  Operating System at Update
     Public Function OS() As String
-        Dim Temp
+        Dim VersionKey
         Dim VersionNumber
         Dim CurrentBuildNumber
         Dim ProductType
@@ -639,48 +639,48 @@ Public Class Form1
         ProductType = MyRegKey.GetValue("ProductType")
         MyRegKey.Close()
 
-        Temp = VersionNumber & CurrentBuildNumber & ProductType
+        VersionKey = VersionNumber & CurrentBuildNumber & ProductType
 
-        If Temp = "4.00.950" Then
+        If VersionKey = "4.00.950" Then
             OS = "Windows 95" 'Release
-        ElseIf Temp = "4.00.1111" Then
+        ElseIf VersionKey = "4.00.1111" Then
             OS = "Windows 95 OSR2" 'Release
-        ElseIf Temp = "4.03.1212" Then
+        ElseIf VersionKey = "4.03.1212" Then
             OS = "Windows 95 OSR2.1" 'Release
-        ElseIf Temp = "4.03.1214" Then
+        ElseIf VersionKey = "4.03.1214" Then
             OS = "Windows 95 OSR2.5" 'Release
-        ElseIf Temp = "4.10.1998" Then
+        ElseIf VersionKey = "4.10.1998" Then
             OS = "Windows 98" 'Release
-        ElseIf Temp = "4.10.2000" Then
+        ElseIf VersionKey = "4.10.2000" Then
             OS = "Windows 98 SP1" 'Release
-        ElseIf Temp = "4.10.2222" Then
+        ElseIf VersionKey = "4.10.2222" Then
             OS = "Windows 98 Second Edition" 'Release
-        ElseIf Temp = "4.90.3000" Then
+        ElseIf VersionKey = "4.90.3000" Then
             OS = "Windows Me" 'Release
         Else
 
-            If Temp = "1381WinNT" Then
+            If VersionKey = "1381WinNT" Then
                 OS = "Windows NT Workstation" 'Release
-            ElseIf Temp = "1381ServerNT" Then
+            ElseIf VersionKey = "1381ServerNT" Then
                 OS = "Windows NT Server"
-            ElseIf Temp = "1381LanmanNT" Then
+            ElseIf VersionKey = "1381LanmanNT" Then
                 OS = "Windows NT Server"
-            ElseIf Temp = "2195WinNT" Then
+            ElseIf VersionKey = "2195WinNT" Then
                 OS = "Windows 2000 Professional"
-            ElseIf Temp = "2195ServerNT" Then
+            ElseIf VersionKey = "2195ServerNT" Then
                 OS = "Windows 2000 Server"
-            ElseIf Temp = "2195LanmanNT" Then
+            ElseIf VersionKey = "2195LanmanNT" Then
                 OS = "Windows 2000 Server"
-            ElseIf Temp = "2600WinNT" Then
+            ElseIf VersionKey = "2600WinNT" Then
                 OS = "Windows XP Professional" 'Release 
-            ElseIf Temp = "3790ServerNT" Then
+            ElseIf VersionKey = "3790ServerNT" Then
                 OS = "Windows 2003 Server"
-            ElseIf Temp = "3790LanmanNT" Then
+            ElseIf VersionKey = "3790LanmanNT" Then
                 OS = "Windows 2003 Server"
             Else
 
                 'fallback for all Windows versions, even those unknown to NWDInventory at time of compilation
-                OS = "Unknown Operating System (" & Temp & ")"
+                OS = "Unknown Operating System (" & VersionKey & ")"
             End If
 
         End If
