@@ -104,7 +104,7 @@ Public Class Form1
 
         'Set up Attr array which contains the Attributes with Name, DataType and ZENworks and Scan-Values
         Try
-            ReDim Attr(18, 5)
+            ReDim Attr(cAttrCount, cAttrNDSValue)
 
             Attr(cAssetTag, cAttrLength) = 128 'Length
             Attr(cAssetTag, cAttrName) = "ZEN:INV Asset Tag" 'Name
@@ -559,7 +559,7 @@ Public Class Form1
 
             For Each WMI In GetObject("winmgmts:").InstancesOf("Win32_LogicalDisk")
                 If WMI.DriveType = 3 Then
-                    Attr(cDiskInfo, cAttrScanValue) = Attr(cDiskInfo, cAttrScanValue) & "[" & WMI.Name.ToString & " " & CStr(System.Math.Round(CDbl(WMI.Size.ToString) / 1024 / 1024)) & " MB"
+                    Attr(cDiskInfo, cAttrScanValue) = Attr(cDiskInfo, cAttrScanValue) & "[" & WMI.Name.ToString & " " & System.Math.Round(CDbl(WMI.Size.ToString) / 1024 / 1024) & " MB"
                     If Enhanced Then
                         Attr(cDiskInfo, cAttrScanValue) = Attr(cDiskInfo, cAttrScanValue) & ", " & System.Math.Round(WMI.FreeSpace / 1024 / 1024) & " MB free, " & WMI.FileSystem.ToString & "] "
                     Else
